@@ -161,7 +161,7 @@ Partial Public Class mFrmSK5020
 				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("COLO01"))) & ","		'色名称
 				
 				strWork = strWork & Format(CInt(WK_Data("SIZE01")), "#0") & ","			'サイズコード
-				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("SIZE01"))) & ","		'サイズ名称
+				strWork = strWork & fncSize_Nm_Get(CInt(WK_Data("SIZE01"))) & ","		'サイズ名称
 				
 				strWork = strWork & Format(CInt(WK_Data("MKOSU01")), "#0") & ","			'初回入数
 				strWork = strWork & Format(CInt(WK_Data("UKOSU01")), "#0") & ","			'売上個数
@@ -182,7 +182,7 @@ Partial Public Class mFrmSK5020
 				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("COLO02"))) & ","		'色名称
 				
 				strWork = strWork & Format(CInt(WK_Data("SIZE02")), "#0") & ","			'サイズコード
-				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("SIZE02"))) & ","		'サイズ名称
+				strWork = strWork & fncSize_Nm_Get(CInt(WK_Data("SIZE02"))) & ","		'サイズ名称
 				
 				strWork = strWork & Format(CInt(WK_Data("MKOSU02")), "#0") & ","			'初回入数
 				strWork = strWork & Format(CInt(WK_Data("UKOSU02")), "#0") & ","			'売上個数
@@ -199,7 +199,7 @@ Partial Public Class mFrmSK5020
 				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("COLO03"))) & ","		'色名称
 				
 				strWork = strWork & Format(CInt(WK_Data("SIZE03")), "#0") & ","			'サイズコード
-				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("SIZE03"))) & ","		'サイズ名称
+				strWork = strWork & fncSize_Nm_Get(CInt(WK_Data("SIZE03"))) & ","		'サイズ名称
 				
 				strWork = strWork & Format(CInt(WK_Data("MKOSU03")), "#0") & ","			'初回入数
 				strWork = strWork & Format(CInt(WK_Data("UKOSU03")), "#0") & ","			'売上個数
@@ -216,7 +216,7 @@ Partial Public Class mFrmSK5020
 				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("COLO04"))) & ","		'色名称
 				
 				strWork = strWork & Format(CInt(WK_Data("SIZE04")), "#0") & ","			'サイズコード
-				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("SIZE04"))) & ","		'サイズ名称
+				strWork = strWork & fncSize_Nm_Get(CInt(WK_Data("SIZE04"))) & ","		'サイズ名称
 				
 				strWork = strWork & Format(CInt(WK_Data("MKOSU04")), "#0") & ","			'初回入数
 				strWork = strWork & Format(CInt(WK_Data("UKOSU04")), "#0") & ","			'売上個数
@@ -233,7 +233,7 @@ Partial Public Class mFrmSK5020
 				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("COLO05"))) & ","		'色名称
 				
 				strWork = strWork & Format(CInt(WK_Data("SIZE05")), "#0") & ","			'サイズコード
-				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("SIZE05"))) & ","		'サイズ名称
+				strWork = strWork & fncSize_Nm_Get(CInt(WK_Data("SIZE05"))) & ","		'サイズ名称
 				
 				strWork = strWork & Format(CInt(WK_Data("MKOSU05")), "#0") & ","			'初回入数
 				strWork = strWork & Format(CInt(WK_Data("UKOSU05")), "#0") & ","			'売上個数
@@ -250,7 +250,7 @@ Partial Public Class mFrmSK5020
 				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("COLO06"))) & ","		'色名称
 				
 				strWork = strWork & Format(CInt(WK_Data("SIZE06")), "#0") & ","			'サイズコード
-				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("SIZE06"))) & ","		'サイズ名称
+				strWork = strWork & fncSize_Nm_Get(CInt(WK_Data("SIZE06"))) & ","		'サイズ名称
 				
 				strWork = strWork & Format(CInt(WK_Data("MKOSU06")), "#0") & ","			'初回入数
 				strWork = strWork & Format(CInt(WK_Data("UKOSU06")), "#0") & ","			'売上個数
@@ -267,7 +267,7 @@ Partial Public Class mFrmSK5020
 				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("COLO07"))) & ","		'色名称
 				
 				strWork = strWork & Format(CInt(WK_Data("SIZE07")), "#0") & ","			'サイズコード
-				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("SIZE07"))) & ","		'サイズ名称
+				strWork = strWork & fncSize_Nm_Get(CInt(WK_Data("SIZE07"))) & ","		'サイズ名称
 				
 				strWork = strWork & Format(CInt(WK_Data("MKOSU07")), "#0") & ","			'初回入数
 				strWork = strWork & Format(CInt(WK_Data("UKOSU07")), "#0") & ","			'売上個数
@@ -284,7 +284,7 @@ Partial Public Class mFrmSK5020
 				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("COLO08"))) & ","		'色名称
 				
 				strWork = strWork & Format(CInt(WK_Data("SIZE08")), "#0") & ","			'サイズコード
-				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("SIZE08"))) & ","		'サイズ名称
+				strWork = strWork & fncSize_Nm_Get(CInt(WK_Data("SIZE08"))) & ","		'サイズ名称
 				
 				strWork = strWork & Format(CInt(WK_Data("MKOSU08")), "#0") & ","			'初回入数
 				strWork = strWork & Format(CInt(WK_Data("UKOSU08")), "#0") & ","			'売上個数
@@ -302,7 +302,7 @@ Partial Public Class mFrmSK5020
 				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("COLO09"))) & ","		'色名称
 				
 				strWork = strWork & Format(CInt(WK_Data("SIZE09")), "#0") & ","			'サイズコード
-				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("SIZE09"))) & ","		'サイズ名称
+				strWork = strWork & fncSize_Nm_Get(CInt(WK_Data("SIZE09"))) & ","		'サイズ名称
 				
 				strWork = strWork & Format(CInt(WK_Data("MKOSU09")), "#0") & ","			'初回入数
 				strWork = strWork & Format(CInt(WK_Data("UKOSU09")), "#0") & ","			'売上個数
@@ -319,7 +319,7 @@ Partial Public Class mFrmSK5020
 				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("COLO10"))) & ","		'色名称
 				
 				strWork = strWork & Format(CInt(WK_Data("SIZE10")), "#0") & ","			'サイズコード
-				strWork = strWork & fncColor_Nm_Get(CInt(WK_Data("SIZE10"))) & ","		'サイズ名称
+				strWork = strWork & fncSize_Nm_Get(CInt(WK_Data("SIZE10"))) & ","		'サイズ名称
 				
 				strWork = strWork & Format(CInt(WK_Data("MKOSU10")), "#0") & ","			'初回入数
 				strWork = strWork & Format(CInt(WK_Data("UKOSU10")), "#0") & ","			'売上個数

@@ -1,0 +1,17 @@
+Namespace Frmプリント範囲
+
+    'ヘッダー表示
+    Public Class CntHeader
+        Inherits UserControl
+
+        Public mcntHP_NAME(11) As String
+
+        Public Sub mcntHP_Init()
+        End Sub
+
+        Public Sub mcntHP_Disp()
+        End Sub
+
+    End Class
+
+End Namespace
