@@ -405,6 +405,8 @@ Partial Public Class mFrmSK5020
             ' runs the FormClosed cleanup.
             .ShowDialog()
 
+            ' Mono ignores Close on a disabled form.
+            Me.Enabled = True
             Me.Close()
 
         End With

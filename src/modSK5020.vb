@@ -2,7 +2,7 @@ Imports common
 Imports ORACLE
 Imports Npgsql
 
-Module modSK5020
+Public Module modSK5020
 
     Public Const gstrPGMID As String = "SK5020"
     Public gstrVER As String = "Ver1.0"
