@@ -47,7 +47,7 @@ Public Class FrmSK5020_設定
 
     'ＯＫ：選んだプリンター（未選択は空白＝既定のプリンター）を書き戻す
     Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
-        Dim strPrinter As String = CStr(lstプリンター.SelectedItem)
+        Dim strPrinter As String = If(CStr(lstプリンター.SelectedItem), "")
 
         If mbln定義有 Then
             mXml画面定義.Xmlプリンター = strPrinter

@@ -192,4 +192,16 @@ Public Class 帳票Tests
         Directory.Delete(gstrAPL_PATH, True)
     End Sub
 
+    '選ばずにＯＫは空白（既定のプリンター）。要素は残り、次の起動の .Trim が通る
+    <Fact>
+    Public Sub 設定_未選択のＯＫは空白()
+        Dim strFile As String = ""
+        Dim frm = fnc設定(PrinterSettings.InstalledPrinters(0), strFile)
+        frm.lstプリンター.SelectedIndex = -1
+        frm.btnOK.PerformClick()
+        Assert.Equal("", gstrPrinterNm)
+        Assert.Contains("<Xmlプリンター />", File.ReadAllText(strFile, Encoding.GetEncoding("Shift_JIS")))
+        Directory.Delete(gstrAPL_PATH, True)
+    End Sub
+
 End Class
