@@ -42,7 +42,7 @@ CREATE TEMP VIEW s_day AS SELECT d, to_char(current_date - d, 'YYYYMMDD')::int A
 
 -- 期首在庫（400日前）、入荷（60日前）
 INSERT INTO idou (kind, hiduke, tenpo, daibun, bunrui, bumon, siire, maker, kurasu, tanto, regi, hinban, color, size, kisetu, kosu, urkei, dkei)
-    SELECT 1, (SELECT hiduke FROM s_day WHERE d = 400), tenpo, bumon / 10, bumon, bumon, maker, maker, kikakcd1, 1, tenpo, hinban, color, size, kikakcd2, 40, 0, 0 FROM s_sku;
+    SELECT 1, (SELECT hiduke FROM s_day WHERE d = 400), tenpo, bumon / 10, bumon, bumon, maker, maker, kikakcd1, 1, tenpo, hinban, color, size, kikakcd2, 80, 0, 0 FROM s_sku;
 INSERT INTO idou (kind, hiduke, tenpo, daibun, bunrui, bumon, siire, maker, kurasu, tanto, regi, hinban, color, size, kisetu, kosu, urkei, dkei)
     SELECT 7, (SELECT hiduke FROM s_day WHERE d = 60), tenpo, bumon / 10, bumon, bumon, maker, maker, kikakcd1, 1, tenpo, hinban, color, size, kikakcd2, 20 + sku % 4, 0, 0 FROM s_sku;
 -- 店舗移動（本店 → 駅前店、30日前）、返品、調整
