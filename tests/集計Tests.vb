@@ -21,15 +21,6 @@ Public Class 集計Tests
         End Sub
     End Class
 
-    'modSK5020（Friend）のグローバル
-    Private Shared ReadOnly mtypMod As Type = GetType(mFrmSK5020).Assembly.GetType("SK5020.modSK5020")
-    Private Shared Function fncG(strName As String) As Object
-        Return mtypMod.GetField(strName).GetValue(Nothing)
-    End Function
-    Private Shared Sub subG(strName As String, objValue As Object)
-        mtypMod.GetField(strName).SetValue(Nothing, objValue)
-    End Sub
-
     Private ReadOnly mfrm As New mFrmSK5020
     Private ReadOnly mfrm範囲 As New Frmプリント範囲.mFrmプリント範囲
     Private ReadOnly mfrm集計 As New Frm集計明細.mFrm集計明細
@@ -45,26 +36,21 @@ Public Class 集計Tests
         Assert.True(mobjCommDB.pfcDBOpen())
         mcnn = mobjCommDB.mcnnMate
         mfrm集計.gcnnMate = mcnn
-        subG("gobjCommDB", mobjCommDB)
-        subG("gFrmプリント範囲", mfrm範囲)
-        subG("gFrm集計明細", mfrm集計)
-        subG("gobjBumon", New clsBumon With {.mcnnMate = mcnn})
-        subG("gobjMaker", New clsMaker With {.mcnnMate = mcnn})
-        subG("gobjSName", New clsSName With {.mcnnMate = mcnn})
-        subG("gobjKikak", New clsKikak With {.mcnnMate = mcnn})
-        subG("gobjHinban", New clsHinban With {.mcnnMate = mcnn})
-        For Each strSet In Split("gintIni会社=1,gintIni処理店舗=99999,gintIni週開始曜日=1,gint期首=4,gint締日=0,gintIniCSV_WRITE_Last=1", ",")
-            subG(Split(strSet, "=")(0), CInt(Split(strSet, "=")(1)))     '設定ファイルと systm の行
+        subグローバル初期化()
+        gobjCommDB = mobjCommDB
+        gFrmプリント範囲 = mfrm範囲
+        gFrm集計明細 = mfrm集計
+        For Each obj In New Object() {gobjBumon, gobjMaker, gobjSName, gobjKikak, gobjHinban}
+            obj.mcnnMate = mcnn
         Next
-        subG("gstrAPL_PATH", gstrTestPath)
+        '設定ファイルと systm の行
+        gintIni会社 = 1 : gintIni処理店舗 = 99999 : gintIni週開始曜日 = 1 : gint期首 = 4 : gint締日 = 0 : gintIniCSV_WRITE_Last = 1
+        gstrAPL_PATH = gstrTestPath
         sub実行("subXml_画面定義_Read")
-        subG("gHeaderTitle", CType(fncG("gudt項目Data"), udt項目Data())(0).mstrMemo1.TrimEnd)
-        If gdtbMain().Columns.Count = 0 Then
-            For Each strSub In {"subMainDataTable_Set", "subSubDataTable_Set", "subHinbanDataTable_Set", "SubMaster_NM_Set"}
-                sub実行(strSub)
-            Next
-        End If
-        CType(fncG("gdtbHinban"), DataTable).Clear()
+        gHeaderTitle = gudt項目Data(0).mstrMemo1.TrimEnd
+        For Each strSub In {"subMainDataTable_Set", "subSubDataTable_Set", "subHinbanDataTable_Set", "SubMaster_NM_Set"}
+            sub実行(strSub)
+        Next
         mdtm基準日 = Date.ParseExact(CStr(fncScalar(mcnn, "SELECT max(hiduke) FROM idou WHERE kind = 51")), "yyyyMMdd", Nothing)
     End Sub
 
@@ -72,9 +58,6 @@ Public Class 集計Tests
         mcnn.Close()
     End Sub
 
-    Private Function gdtbMain() As DataTable
-        Return fncG("gdtbMain")
-    End Function
     Private Function fnc実行(strName As String, ParamArray objArg() As Object) As Object
         Return GetType(mFrmSK5020).GetMethod(strName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mfrm, objArg)
     End Function
@@ -138,12 +121,12 @@ Public Class 集計Tests
             " coalesce(sum(i.kosu) FILTER (WHERE kind = 51 AND hiduke BETWEEN {2} AND {3}), 0) AS mkosu," &
             " sum(CASE WHEN kind IN (1, 7, 8, 9, 10) THEN i.kosu WHEN kind = 11 THEN -i.kosu ELSE 0 END) AS zkosu" &
             " FROM idou i JOIN hinban h USING (maker, hinban) WHERE i.maker IN ({4}) GROUP BY 1, 2, 3, 4, 5",
-            fncG("gintTS_Date"), fncG("gintTE_Date"), fncG("gintS_Date"), fncG("gintE_Date"), strMaker)
+            gintTS_Date, gintTE_Date, gintS_Date, gintE_Date, strMaker)
         mdic品番 = New Dictionary(Of String, Decimal())
         mdic組 = New Dictionary(Of String, DataRow)
         For Each r As DataRow In dtb.Rows
             Dim strKey As String = r("bumon") & "|" & r("maker") & "|" & r("hinban")
-            If Not mdic品番.ContainsKey(strKey) Then mdic品番(strKey) = {If(fncG("gintRbn3_Type") = 1, r("bumon"), r("maker")), 0, 0, 0, 0, 0, 1}
+            If Not mdic品番.ContainsKey(strKey) Then mdic品番(strKey) = {If(gintRbn3_Type = 1, r("bumon"), r("maker")), 0, 0, 0, 0, 0, 1}
             Dim dec = mdic品番(strKey)
             dec(1) += r("ukosu") : dec(2) += r("urkei") : dec(3) += r("dkei") : dec(4) += r("mkosu") : dec(5) += r("zkosu") : dec(6) += 1
             mdic組(r("maker") & "|" & r("hinban") & "|" & r("color") & "|" & r("size")) = r
@@ -153,9 +136,9 @@ Public Class 集計Tests
     'gdtbMain を SQL と照合：グループ順、上位 N 件、品番の数字、カラー・サイズ枠
     Private Sub sub明細確認(strMaker As String, intN As Integer)
         sub期待値(strMaker)
-        Dim int1 As Integer = If(fncG("gintRbn1_Type") = 1, 2, 1), int2 As Integer = 3 - int1
-        Dim strGrp As String = If(fncG("gintRbn3_Type") = 1, "BUMON", "MAKER"), strM1 = {"", "KOSU", "URKEI"}(int1), strM2 = {"", "KOSU", "URKEI"}(int2)
-        Dim rows = gdtbMain().Rows.Cast(Of DataRow).ToList
+        Dim int1 As Integer = If(gintRbn1_Type = 1, 2, 1), int2 As Integer = 3 - int1
+        Dim strGrp As String = If(gintRbn3_Type = 1, "BUMON", "MAKER"), strM1 = {"", "KOSU", "URKEI"}(int1), strM2 = {"", "KOSU", "URKEI"}(int2)
+        Dim rows = gdtbMain.Rows.Cast(Of DataRow).ToList
         Assert.NotEmpty(rows)
         Assert.Equal(rows.Select(Function(r) CInt(r(strGrp))).OrderBy(Function(i) i), rows.Select(Function(r) CInt(r(strGrp))))
         Dim grps = mdic品番.Values.Where(Function(v) v(int1) > 0).GroupBy(Function(v) v(0)).ToList
@@ -297,7 +280,7 @@ Public Class 集計Tests
             Dim dtm前 = {dtm.AddDays(-1), dtm.AddDays(-7), dtm.AddMonths(-1), dtm.AddMonths(-6), dtm.AddYears(-1)}(int期間 - 1)
             int期待 = fnc期間(int期間, dtm).Concat(fnc期間(int期間, dtm前)).ToArray
         End If
-        Assert.Equal(int期待, {"gintTS_Date", "gintTE_Date", "gintS_Date", "gintE_Date"}.Select(Function(s) CInt(fncG(s))))
+        Assert.Equal(int期待, {gintTS_Date, gintTE_Date, gintS_Date, gintE_Date})
         sub明細確認("101, 102, 103", 8)
     End Sub
 
@@ -327,7 +310,7 @@ Public Class 集計Tests
     Public Sub 実行_該当なし()
         sub入力(1, 1, 1, 8, "2000/01/01")
         Assert.True(fnc実行("Fncデータ取得実行"))
-        Assert.Equal(0, gdtbMain().Rows.Count)
+        Assert.Equal(0, gdtbMain.Rows.Count)
     End Sub
 
     'F8：ＣＳＶ（タイトル、見出し B/C、品番ごとに１行）。ブランド別は売上額順。フォルダは終了時に設定ファイルへ
@@ -346,11 +329,11 @@ Public Class 集計Tests
         Assert.Equal({"品番別ベストランキング(SK5020)", ""}, strLine.Take(2))
         Assert.StartsWith({"部門,部門S,部門名称,メーカー,メーカー名称,品番,品番名称,上代,", "メーカー,メーカー名称,品番,品番名称,部門,部門S,部門名称,上代,"}(int集計単位 - 1), strLine(2))
         Assert.Equal(95, strLine(2).Count(Function(c) c = ","c))
-        Assert.Equal(gdtbMain().Rows.Count + 3, strLine.Length)
+        Assert.Equal(gdtbMain.Rows.Count + 3, strLine.Length)
         sub明細確認("101, 102, 103", 2)       'gdtbMain は SQL と一致、ＣＳＶはその各行
         Dim dic名称 = fncTable("SELECT main || '|' || cd, nm FROM sname UNION VALUES ('8|0', ''), ('6|0', '')").Rows.Cast(Of DataRow).ToDictionary(Function(r) CStr(r(0)), Function(r) r(1))
-        For intI = 0 To gdtbMain().Rows.Count - 1
-            Dim r = gdtbMain().Rows(intI)
+        For intI = 0 To gdtbMain.Rows.Count - 1
+            Dim r = gdtbMain.Rows(intI)
             Dim n = fncTable("SELECT b.nm, m.nm, h.nm, h.ukin, k.nm FROM hinban h JOIN maker m USING (maker) JOIN bumon b ON b.bumon = {0}" &
                 " JOIN kikak k ON k.bumon = {0} AND k.kikakcd = 2 AND k.kikakmeis = h.kikakcd2 WHERE h.maker = {1} AND h.hinban = '{2}'", r("BUMON_M"), r("MAKER"), r("HINBAN")).Rows(0)
             Dim lst As New List(Of Object) From {r("BUMON_M"), r("BUMON_S"), n(0), r("MAKER"), n(1), r("HINBAN"), n(2)}
@@ -362,7 +345,7 @@ Public Class 集計Tests
             Next
             Assert.Equal(String.Join(",", lst) & ",", strLine(3 + intI))
         Next
-        Assert.Equal(strDir, fncG("gstrIniCSV_WRITE_PATHLast"))
+        Assert.Equal(strDir, gstrIniCSV_WRITE_PATHLast)
 
         mobjCommDB.mstrPATH = strDir
         sub実行("mFrmSK5020_FormClosed", Nothing, Nothing)
@@ -383,14 +366,14 @@ Public Class 集計Tests
         Dim strFile = Path.GetTempFileName()
         File.WriteAllText(strFile, "前回")
         mobjCommDB.mstrCSV_Write_File_Name = strFile
-        subG("gstrIniCSV_WRITE_PATHLast", "/前回")
+        gstrIniCSV_WRITE_PATHLast = "/前回"
         sub入力(2, 1, 1, 2, fnc日(0, "yyyy/MM/dd"))
         Assert.True(fnc実行("Fncデータ取得実行"))
         sub実行("subＣＳＶ書出処理")
         Assert.True(mobjCommDB.FncGET_MSG(22, 22))
         Assert.Equal(mobjCommDB.mstrMsg_1, mfrm範囲.CntFP.mcntFPstrMsg)
         Assert.Equal("前回", File.ReadAllText(strFile))
-        Assert.Equal("/前回", fncG("gstrIniCSV_WRITE_PATHLast"))
+        Assert.Equal("/前回", gstrIniCSV_WRITE_PATHLast)
         File.Delete(strFile)
     End Sub
 
