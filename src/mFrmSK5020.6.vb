@@ -171,9 +171,6 @@ Partial Public Class mFrmSK5020
                             Else
                                 'ＣＳＶ書出し処理
                                 Call subＣＳＶ書出処理()
-                                'メッセージ消去（ CSV 処理中・・）
-                                .CntFP.mcntFPstrMsg = ""
-                                Call .CntFP.cntsubFP_Disp(5)
 
                             End If
                         End If

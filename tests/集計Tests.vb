@@ -324,6 +324,8 @@ Public Class 集計Tests
         mobjCommDB.mstr保存先 = Path.Combine(strDir, "rank.csv")
         sub入力(2, 1, int集計単位, 2, fnc日(0, "yyyy/MM/dd"))
         sub実行("gFrmプリント範囲_Out", 8)
+        Assert.True(mobjCommDB.FncGET_MSG(27, 27))
+        Assert.Equal(mobjCommDB.mstrMsg_1, mfrm範囲.CntFP.mcntFPstrMsg)
 
         Dim strLine = File.ReadAllLines(mobjCommDB.mstr保存先, Text.Encoding.GetEncoding("Shift_JIS"))
         Assert.Equal({"品番別ベストランキング(SK5020)", ""}, strLine.Take(2))
@@ -368,8 +370,7 @@ Public Class 集計Tests
         mobjCommDB.mstrCSV_Write_File_Name = strFile
         gstrIniCSV_WRITE_PATHLast = "/前回"
         sub入力(2, 1, 1, 2, fnc日(0, "yyyy/MM/dd"))
-        Assert.True(fnc実行("Fncデータ取得実行"))
-        sub実行("subＣＳＶ書出処理")
+        sub実行("gFrmプリント範囲_Out", 8)
         Assert.True(mobjCommDB.FncGET_MSG(22, 22))
         Assert.Equal(mobjCommDB.mstrMsg_1, mfrm範囲.CntFP.mcntFPstrMsg)
         Assert.Equal("前回", File.ReadAllText(strFile))
