@@ -143,7 +143,7 @@ Namespace Frm集計明細
             End If
             mcmd.Dispose()
             mcmd = Nothing
-            Me.Close()
+            Me.DialogResult = DialogResult.OK
         End Sub
 
         '中止
