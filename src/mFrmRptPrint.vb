@@ -289,7 +289,7 @@ Public Class mFrmRptPrint
         Dim btn終了 As New Button With {.Text = "F1 終了", .Width = 90}
         Dim btn前頁 As New Button With {.Text = "前頁", .Width = 90}
         Dim btn次頁 As New Button With {.Text = "次頁", .Width = 90}
-        AddHandler btn終了.Click, Sub() Me.Close()
+        AddHandler btn終了.Click, Sub() Me.DialogResult = DialogResult.Cancel
         AddHandler btn前頁.Click, Sub() sub頁送り(-1)
         AddHandler btn次頁.Click, Sub() sub頁送り(1)
         pnl.Controls.AddRange({btn終了, btn前頁, btn次頁, mlbl頁})
@@ -306,7 +306,7 @@ Public Class mFrmRptPrint
     Private Sub mFrmRptPrint_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
         Select Case e.KeyCode
             Case Keys.F1, Keys.Escape
-                Me.Close()
+                Me.DialogResult = DialogResult.Cancel
             Case Keys.PageUp
                 If mctlPreview IsNot Nothing Then sub頁送り(-1)
             Case Keys.PageDown
@@ -316,7 +316,12 @@ Public Class mFrmRptPrint
 
     '即印字、ＰＤＦは表示の後に出力して閉じる
     Private Sub mFrmRptPrint_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
-        If gintPrintType = 1 Then Exit Sub
+        If gintPrintType = 1 Then
+            'Mono のプレビューは頁を作る間の Printing 画面にキー入力を移したままにするので、頁を作らせてから戻す
+            mctlPreview.Refresh()
+            mctlPreview.Focus()
+            Exit Sub
+        End If
         Me.Refresh()
         Try
             If gintPrintType = 2 Then
@@ -327,7 +332,7 @@ Public Class mFrmRptPrint
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
-        Me.Close()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
 #End Region
