@@ -416,8 +416,8 @@ Partial Public Class mFrmSK5020
                 .gPara基本(28).intGroup = 4     'レジ区分
 
                 If gintRbn2_Type = 6 Then
-                    .gPara基本(1).lngFrom = gintE_Date      '日付From
-                    .gPara基本(1).lngTo = gintE_Date          '日付To
+                    .gPara基本(1).lngFrom = gintTE_Date      '日付From
+                    .gPara基本(1).lngTo = gintTE_Date          '日付To
                 Else
                     .gPara基本(1).lngFrom = gintInE_Date      '日付From
                     .gPara基本(1).lngTo = gintInE_Date          '日付To

@@ -281,6 +281,7 @@ Public Class 集計Tests
             int期待 = fnc期間(int期間, dtm).Concat(fnc期間(int期間, dtm前)).ToArray
         End If
         Assert.Equal(int期待, {gintTS_Date, gintTE_Date, gintS_Date, gintE_Date})
+        Assert.Equal(CLng(fnc日(0)), mfrm集計.gPara基本(1).lngTo)      '最後の在庫は入力の終了日で
         sub明細確認("101, 102, 103", 8)
     End Sub
 
