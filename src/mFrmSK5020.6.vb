@@ -34,6 +34,7 @@ Partial Public Class mFrmSK5020
                 Case 17
                     frmSK5020 = New FrmSK5020_設定
                     Call frmSK5020.ShowDialog()
+                    Call frmSK5020.Dispose()
                     frmSK5020 = Nothing
                     Call .CntFP.cntsubFP_Disp(1)
 
@@ -64,6 +65,7 @@ Partial Public Class mFrmSK5020
                                 gintPrintType = 1
                                 'Mod Start 2014/09/29
                                 Call フォーム.ShowDialog()
+                                Call フォーム.Dispose()
                                 フォーム = Nothing
                                 'Mod End 2014/09/29
 
@@ -100,6 +102,7 @@ Partial Public Class mFrmSK5020
 
                                 'Mod Start 2014/09/29
                                 Call フォーム.ShowDialog()
+                                Call フォーム.Dispose()
                                 フォーム = Nothing
                                 'Mod End 2014/09/29
 
@@ -142,6 +145,7 @@ Partial Public Class mFrmSK5020
                                     gintPrintType = 3
 
                                     Call フォーム.ShowDialog()
+                                    Call フォーム.Dispose()
                                     フォーム = Nothing
                                 End If
 
