@@ -55,7 +55,7 @@ Partial Public Class mFrmSK5020
 				.CntFP.mcntFPintPbar(1) = Ctr
 				
 				'///// 描画
-				.CntFP.cntsubFP_Disp(6)
+				.CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_PBAR)
 				
 				' CInt is applied to every column, so a DBNull value in any of them throws instead
 				' of being written as 0.

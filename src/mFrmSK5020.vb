@@ -368,7 +368,7 @@ Partial Public Class mFrmSK5020
                 .Fkey(lngcnt) = .CntFP.mcntFPintF_FUNC(lngcnt)
             Next lngcnt
 
-            .CntFP.cntsubFP_Disp(1)
+            .CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_FKEY)
 
             .mblnChk_Cancel = False
             ' The staff number is redisplayed padded to five digits, for example 42 as "00042".

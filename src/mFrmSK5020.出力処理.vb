@@ -24,9 +24,9 @@ Partial Public Class mFrmSK5020
         With gFrmプリント範囲
             .CntFP.mcntFPintPbar(0) = 20
             .CntFP.mcntFPintPbar(1) = 0
-            .CntFP.cntsubFP_Disp(6)
+            .CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_PBAR)
             .CntFP.mcntFPstrMsg = ""
-            .CntFP.cntsubFP_Disp(5)
+            .CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_STRINFO)
 
             ' Button codes: 17 opens the settings dialog, 1 closes both forms, and 5, 6, 7 and 8
             ' check the input, fetch data and produce output. Any other code does nothing.
@@ -36,7 +36,7 @@ Partial Public Class mFrmSK5020
                     Call frmSK5020.ShowDialog()
                     Call frmSK5020.Dispose()
                     frmSK5020 = Nothing
-                    Call .CntFP.cntsubFP_Disp(1)
+                    Call .CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_FKEY)
 
                 Case 1
                     ' The value is read from the range form before .Close() on the next line.
@@ -95,7 +95,7 @@ Partial Public Class mFrmSK5020
                                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                     End If
                                 End With
-                                Call .CntFP.cntsubFP_Disp(5)
+                                Call .CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_STRINFO)
                                 ' Refresh repaints the status area before ShowDialog blocks this
                                 ' code.
                                 Call .CntFP.Refresh()
@@ -112,7 +112,7 @@ Partial Public Class mFrmSK5020
                                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                     End If
                                 End With
-                                Call .CntFP.cntsubFP_Disp(5)
+                                Call .CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_STRINFO)
                             End If
                         End If
                     End If
@@ -134,7 +134,7 @@ Partial Public Class mFrmSK5020
                                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                     End If
                                 End With
-                                gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
+                                gFrmプリント範囲.CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_STRINFO)
 
                                 'PDFファイル出力関数の呼び出し
                                 intpdfRtn = subPDFFile_Out()
@@ -157,7 +157,7 @@ Partial Public Class mFrmSK5020
                                 ' status text.
                                 gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
                             End With
-                            Call .CntFP.cntsubFP_Disp(5)
+                            Call .CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_STRINFO)
 
                         End If
                     End If
@@ -214,7 +214,7 @@ Partial Public Class mFrmSK5020
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                 End With
-                Call .CntFP.cntsubFP_Disp(5)
+                Call .CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_STRINFO)
 
                 fnc実行条件チェック = False 'エラー終了
                 Exit Function

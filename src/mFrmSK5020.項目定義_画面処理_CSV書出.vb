@@ -457,7 +457,7 @@ Partial Public Class mFrmSK5020
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
             End If
         End With
-        Call gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
+        Call gFrmプリント範囲.CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_STRINFO)
 
         ' Full-width and half-width spaces are removed from the title, for example "定番 分析" becomes
         ' "定番分析ＣＳＶ書出し".
@@ -490,7 +490,7 @@ Partial Public Class mFrmSK5020
                             gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                         End If
                     End With
-                    Call gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
+                    Call gFrmプリント範囲.CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_STRINFO)
                     ' The remembered path is updated only after header and items have both been
                     ' written.
                     gstrIniCSV_WRITE_PATHLast = gobjCommDB.mstrCSV_Write_Path
@@ -502,21 +502,21 @@ Partial Public Class mFrmSK5020
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
             End With
-            Call gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
+            Call gFrmプリント範囲.CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_STRINFO)
         ElseIf intRtn = 2 Then
             With gobjCommDB
                 If .FncGET_MSG(22, 22) Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
             End With
-            Call gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
+            Call gFrmプリント範囲.CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_STRINFO)
         Else
             With gobjCommDB
                 If .FncGET_MSG(20, 20) Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
             End With
-            Call gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
+            Call gFrmプリント範囲.CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_STRINFO)
         End If
 
     End Sub
