@@ -18,20 +18,14 @@ Partial Public Class mFrmSK5020
 	'========================================================================================
 	Private Function fncCSV_Write_Item() As Boolean
 		
-		Dim Rtn As Integer
 		Dim Ctr As Integer
 		Dim WK_Row As Integer
 		
 		Dim WK_Data As DataRow
 		
-		Dim intWork_Su As Integer
-		Dim intComp_Cd As Integer
-		
 		Dim strWork As String
 		
 		Dim WK_bln As Boolean
-		
-		Dim intPosi As Integer
 		
 		' When the table has no rows, the loop body never runs and the function returns True with
 		' nothing written.

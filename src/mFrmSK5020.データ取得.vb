@@ -543,7 +543,6 @@ Partial Public Class mFrmSK5020
         Dim intBUMONDSPCNT As Integer
         Dim decURI As Decimal
         Dim intMaker As Integer
-        Dim wudtMain As DataRow
         Dim workMain As DataRow
         Dim dtbwork As DataTable
 
@@ -571,9 +570,7 @@ Partial Public Class mFrmSK5020
             If gintRbn3_Type = 1 Then
                 If intBumon = CInt(workMain.Item("BUMON")) Then
                     If intBUMONDSPCNT < gintMax Then
-                        wudtMain = dtbwork.NewRow
-                        wudtMain = workMain
-                        dtbwork.ImportRow(wudtMain)
+                        dtbwork.ImportRow(workMain)
                     End If
                     ' The count keeps rising past gintMax; it is only compared and never stops the
                     ' loop.
@@ -581,24 +578,18 @@ Partial Public Class mFrmSK5020
                 Else
                     ' The first row of each new group is always kept and restarts the count at 1,
                     ' even when gintMax is 0.
-                    wudtMain = dtbwork.NewRow
-                    wudtMain = workMain
-                    dtbwork.ImportRow(wudtMain)
+                    dtbwork.ImportRow(workMain)
                     intBumon = workMain.Item("BUMON")
                     intBUMONDSPCNT = 1
                 End If
             Else
                 If intMaker = CInt(workMain.Item("MAKER")) Then
                     If intBUMONDSPCNT < gintMax Then
-                        wudtMain = dtbwork.NewRow
-                        wudtMain = workMain
-                        dtbwork.ImportRow(wudtMain)
+                        dtbwork.ImportRow(workMain)
                     End If
                     intBUMONDSPCNT = intBUMONDSPCNT + 1
                 Else
-                    wudtMain = dtbwork.NewRow
-                    wudtMain = workMain
-                    dtbwork.ImportRow(wudtMain)
+                    dtbwork.ImportRow(workMain)
                     intMaker = workMain.Item("MAKER")
                     intBUMONDSPCNT = 1
                 End If

@@ -46,16 +46,14 @@ Partial Public Class mFrmSK5020
 
 
                 Case 5
-                    ' Not (Not x) is the same as x, so output goes ahead only when the check
-                    ' passes.
-                    If Not (Not fnc実行条件チェック()) Then
+                    If fnc実行条件チェック() Then
 
                         If Fncデータ取得実行() Then
 
                             ' With zero rows, message 15 is shown and the report form is never
                             ' opened.
                             If gdtbMain.Rows.Count = 0 Then
-                                If Not (Not gobjCommDB.FncGET_MSG(15, 15)) Then
+                                If gobjCommDB.FncGET_MSG(15, 15) Then
                                     MsgBox(gobjCommDB.mstrMsg_1)
                                 End If
 
@@ -75,12 +73,12 @@ Partial Public Class mFrmSK5020
 
 
                 Case 6
-                    If Not (Not fnc実行条件チェック()) Then
+                    If fnc実行条件チェック() Then
 
                         If Fncデータ取得実行() Then
 
                             If gdtbMain.Rows.Count = 0 Then
-                                If Not (Not gobjCommDB.FncGET_MSG(15, 15)) Then
+                                If gobjCommDB.FncGET_MSG(15, 15) Then
                                     MsgBox(gobjCommDB.mstrMsg_1)
                                 End If
 
@@ -91,7 +89,7 @@ Partial Public Class mFrmSK5020
                                 With gobjCommDB
                                     ' Message 24 is shown before the modal report form and message
                                     ' 25 after it closes.
-                                    If Not (Not .FncGET_MSG(24, 24)) Then
+                                    If .FncGET_MSG(24, 24) Then
                                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                     End If
                                 End With
@@ -108,7 +106,7 @@ Partial Public Class mFrmSK5020
 
                                 'メッセージの設定 & 表示
                                 With gobjCommDB
-                                    If Not (Not .FncGET_MSG(25, 25)) Then
+                                    If .FncGET_MSG(25, 25) Then
                                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                     End If
                                 End With
@@ -183,7 +181,6 @@ Partial Public Class mFrmSK5020
             End Select
 
         End With
-        e = 0
     End Sub
 
     '************************************************************************************************
@@ -198,9 +195,6 @@ Partial Public Class mFrmSK5020
     '************************************************************************************************
     Private Function fnc実行条件チェック() As Boolean
 
-        Dim strERR_Msg As String        'エラーメッセージ設定用バッファ
-        Dim strERR_Ctrl As String       'エラー項目名設定用バッファ
-
         ' The result defaults to True. Only the input-error path sets it to False.
         fnc実行条件チェック = True
 
@@ -210,7 +204,7 @@ Partial Public Class mFrmSK5020
             If .mblnERR_On Then
                 'エラーメッセージの設定
                 With gobjCommDB
-                    If Not (Not .FncGET_MSG(17, 17)) Then
+                    If .FncGET_MSG(17, 17) Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                 End With

@@ -10,11 +10,10 @@ Partial Public Class mFrmSK5020
     'テーブル項目データ変換処理
     '------------------------------------------------------------------------------------------------
     Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim intMAX As Integer = intI
         ' Copies one split definition row into gudt項目Data(intI). strData(0) is not used. The row
         ' needs at least 19 elements (0-18); a shorter row raises IndexOutOfRangeException, and a
         ' non-numeric value in a CInt field throws.
-        With gudt項目Data(intMAX)
+        With gudt項目Data(intI)
             .mstrName = strData(1)
             .mintFlag = CInt(strData(2))
             .mintKey = CInt(strData(3))
@@ -37,7 +36,7 @@ Partial Public Class mFrmSK5020
             ' them with CLng, so a non-numeric value in any other row throws.
             If intI = 16 Then
                 .mstrInitFrom = strData(13)
-                .mstrInitTo = CStr(strData(14)).Trim
+                .mstrInitTo = strData(14).Trim
             Else
                 .mlngInitFrom = CLng(strData(13))
                 .mlngInitTo = CLng(strData(14))
@@ -91,10 +90,9 @@ Partial Public Class mFrmSK5020
     '帳票ヘッダーテーブルデータ変換処理
     '------------------------------------------------------------------------------------------------
     Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim intMAX As Integer = intI
         ' strData(1)-(30) map to mstrHeaderNm1-30, so the row needs at least 31 elements.
         ' strData(0) is not used.
-        With gudt帳票ヘッダー項目Data(intMAX)
+        With gudt帳票ヘッダー項目Data(intI)
             .mstrHeaderNm1 = strData(1)                       'プリントフラグ名称
             .mstrHeaderNm2 = strData(2)                       'プリントフラグ名称
             .mstrHeaderNm3 = strData(3)                       'プリントフラグ名称
@@ -143,7 +141,6 @@ Partial Public Class mFrmSK5020
         Call subGetkikakNM()
     End Sub
     Private Sub subGetBumonNM()
-        Dim strWHERE As String = ""
         Dim PrimaryKeys(0) As DataColumn
 
         ' Columns.Add returns the new column, which becomes the key. Rows are then found by CD,
@@ -157,7 +154,6 @@ Partial Public Class mFrmSK5020
         End With
     End Sub
     Private Sub subGetMakerNM()
-        Dim strWHERE As String = ""
         Dim PrimaryKeys(0) As DataColumn
 
         PrimaryKeys(0) = gdtbMaker.Columns.Add("CD", GetType(System.Int32))
@@ -170,7 +166,6 @@ Partial Public Class mFrmSK5020
         End With
     End Sub
     Private Sub subGetColorNM()
-        Dim strWHERE As String = ""
         Dim PrimaryKeys(0) As DataColumn
 
         PrimaryKeys(0) = gdtbcolor.Columns.Add("CD", GetType(System.Int32))
@@ -185,7 +180,6 @@ Partial Public Class mFrmSK5020
         End With
     End Sub
     Private Sub subGetsizeNM()
-        Dim strWHERE As String = ""
         Dim PrimaryKeys(0) As DataColumn
 
         PrimaryKeys(0) = gdtbsize.Columns.Add("CD", GetType(System.Int32))
@@ -198,7 +192,6 @@ Partial Public Class mFrmSK5020
         End With
     End Sub
     Private Sub subGetkikakNM()
-        Dim strWHERE As String = ""
         ' The key is the combination of BUMON, KIKAKCD and KIKAKMEIS, so the same KIKAKCD may
         ' appear under different departments.
         Dim PrimaryKeys(2) As DataColumn
@@ -243,7 +236,7 @@ Partial Public Class mFrmSK5020
             Call .CntHP.mcntHP_Disp()   'プリントフォームヘッダー表示
 
             '初期フォーカス
-            CType(.txt店舗From, System.Windows.Forms.Control).Focus()
+            .txt店舗From.Focus()
 
 
         End With
@@ -266,10 +259,10 @@ Partial Public Class mFrmSK5020
             Call .Fnc日付範囲取得()
             Call .Fnc年月範囲取得()
             '初期表示
-            CType(gFrmプリント範囲.txt年月日From, System.Windows.Forms.TextBox).Text = Format(.mintStart月日付, "0000/00/00")
-            CType(gFrmプリント範囲.txt年月日２From, System.Windows.Forms.TextBox).Text = Format(.mintStart月日付, "0000/00/00")
-            CType(gFrmプリント範囲.txt年月日To, System.Windows.Forms.TextBox).Text = Format(.mintEnd月日付, "0000/00/00")
-            CType(gFrmプリント範囲.txt年月日２To, System.Windows.Forms.TextBox).Text = Format(.mintEnd月日付, "0000/00/00")
+            gFrmプリント範囲.txt年月日From.Text = Format(.mintStart月日付, "0000/00/00")
+            gFrmプリント範囲.txt年月日２From.Text = Format(.mintStart月日付, "0000/00/00")
+            gFrmプリント範囲.txt年月日To.Text = Format(.mintEnd月日付, "0000/00/00")
+            gFrmプリント範囲.txt年月日２To.Text = Format(.mintEnd月日付, "0000/00/00")
         End With
 
         '初期フォーカス設定
@@ -279,13 +272,13 @@ Partial Public Class mFrmSK5020
             ' starts at the department field.
             If gintIni処理店舗 = 99999 Then
                 If .gudt項目Data(1).mintFlag = 1 Then
-                    CType(.txt店舗From, System.Windows.Forms.Control).Focus()
+                    .txt店舗From.Focus()
                 Else
-                    CType(.txt年月日From, System.Windows.Forms.Control).Focus()
+                    .txt年月日From.Focus()
                     .Sub店舗自由選択()
                 End If
             Else
-                CType(.txt部門From, System.Windows.Forms.Control).Focus()
+                .txt部門From.Focus()
             End If
         End With
     End Sub
@@ -447,7 +440,6 @@ Partial Public Class mFrmSK5020
     'ＣＳＶ書出し処理
     '------------------------------------------------------------------------------------------------
     Private Sub subＣＳＶ書出処理()
-        Dim strPass As String       '検査用パス
         Dim intRtn As Integer
 
         With gobjCommDB
@@ -476,7 +468,6 @@ Partial Public Class mFrmSK5020
         Call gobjCommDB.pfcCSV_Write_Main() 'csv書出し共通用
 
 
-        strPass = gobjCommDB.mstrCSV_Write_File_Name
         intRtn = gobjCommDB.mintCSV_Write_Status
         ' Status 0 continues to writing. Status 1 shows message 21, status 2 shows message 22, and
         ' any other value shows message 20.
@@ -547,7 +538,6 @@ Partial Public Class mFrmSK5020
     'タイトル情報(ＣＳＶタイトル情報)を書き込み
     '------------------------------------------------------------------------------------------------
     Private Function fncCSV_Write_Title() As Boolean
-        Dim strhead(7) As String
         Dim intI, intMemo2 As Integer
         Dim strWrite As String = ""
 
