@@ -359,9 +359,9 @@ PrExit:
 	''' total for each of slots 0 to 6. gdecUkeiS and gdecSoriS must each hold at least seven
 	''' entries.
 	''' </summary>
-	Private Function FncCSV_Total_Writr() As Boolean
+	Private Function FncCSV_Total_Write() As Boolean
 		
-        FncCSV_Total_Writr = True
+        FncCSV_Total_Write = True
 		
 		
 		Dim strWork As String
@@ -399,7 +399,7 @@ PrExit:
 		strWork = strWork & Format(gdecSoriS(6), "#0") & ","
 		
 		If FncCSV_Write(strWork) = False Then
-			FncCSV_Total_Writr = False : GoTo Exit_er
+			FncCSV_Total_Write = False : GoTo Exit_er
 		End If
 		
 Exit_pr: 
@@ -408,7 +408,7 @@ Exit_pr:
 		
 Exit_er: 
 		
-        FncCSV_Total_Writr = False : GoTo PrExit
+        FncCSV_Total_Write = False : GoTo PrExit
 		
 PrExit: 
 		
@@ -421,13 +421,13 @@ PrExit:
 	''' gdecSoriT. The pairs come in the same order as the totals line, so each share sits under its
 	''' total.
 	''' </summary>
-	Private Function FncCSV_Kousei_Writr() As Boolean
+	Private Function FncCSV_Kousei_Write() As Boolean
 		
 		Dim Ctr As Integer
 		
 		Dim decWork As Decimal
 		
-		FncCSV_Kousei_Writr = True
+		FncCSV_Kousei_Write = True
 		
 		Dim strWork As String
 		
@@ -455,7 +455,7 @@ PrExit:
 		Next 
 		
 		If FncCSV_Write(strWork) = False Then
-			FncCSV_Kousei_Writr = False : GoTo Exit_er
+			FncCSV_Kousei_Write = False : GoTo Exit_er
 		End If
 		
 Exit_pr: 
@@ -464,7 +464,7 @@ Exit_pr:
 		
 Exit_er: 
 		
-        FncCSV_Kousei_Writr = False : GoTo PrExit
+        FncCSV_Kousei_Write = False : GoTo PrExit
 		
 PrExit: 
 		

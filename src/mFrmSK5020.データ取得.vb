@@ -83,7 +83,7 @@ Partial Public Class mFrmSK5020
     ''' Writes the report to PDF and returns the writer's status: 0 done, 1 file not created, 2
     ''' cancelled, anything else unexpected. Each case shows its own message.
     ''' </summary>
-    Private Function subPDFFile_Out() As Integer
+    Private Function fncPDFFile_Out() As Integer
 
         With gobjCommDB
             '帳票出力・・・部品使用
@@ -94,9 +94,9 @@ Partial Public Class mFrmSK5020
             .mstrCSV_Write_Filter_Chk = ".PDF"
             .pfcCSV_Write_Main()
 
-            subPDFFile_Out = .mintCSV_Write_Status
+            fncPDFFile_Out = .mintCSV_Write_Status
 
-            Select Case subPDFFile_Out
+            Select Case fncPDFFile_Out
                 Case 0  '正常終了
                     ' When the message lookup fails, mcntFPstrMsg is not updated and the display
                     ' shows whatever message was set before.
@@ -136,10 +136,10 @@ Partial Public Class mFrmSK5020
     ''' </summary>
     Private Function Fncデータ取得実行() As Boolean
 
-        Dim blnStutas As Boolean
+        Dim blnStatus As Boolean
         Dim dtmS_Date As Date
         Dim dtmE_Date As Date
-        Dim intTmp1 As Integer
+        Dim int日数 As Integer
         Dim strOrder As String
         Dim dtb As DataTable
         Dim dtb_tmp As DataTable
@@ -147,7 +147,7 @@ Partial Public Class mFrmSK5020
         Dim drv As DataRowView
 
         Fncデータ取得実行 = True
-        blnStutas = False
+        blnStatus = False
 
         bln処理 = True
 
@@ -262,11 +262,11 @@ Partial Public Class mFrmSK5020
         gFrmプリント範囲.CntFP.mcntFPintPbar(1) = 4
         gFrmプリント範囲.CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_PBAR)
 
-        ' An empty current-period result sets blnStutas, so the previous-period and stock passes
+        ' An empty current-period result sets blnStatus, so the previous-period and stock passes
         ' are skipped.
         If gFrm集計明細.gblnCancel = False Then
             If gFrm集計明細.gudtOutTable_1.Rows.Count = 0 Then
-                blnStutas = True
+                blnStatus = True
             Else
                 '実績集計データをデータテーブルに移す
                 Call subdtbData_To_dtbSUB_URIAGE()
@@ -274,11 +274,11 @@ Partial Public Class mFrmSK5020
         Else
             gobjCommDB.psbログ出力(gstrPGMID & ",売上取得処理　中止されました。")
             MsgBox("途中中止されました。")
-            blnStutas = True
+            blnStatus = True
             Fncデータ取得実行 = False
         End If
 
-        If blnStutas = False Then
+        If blnStatus = False Then
             '中止されていない場合
             '進捗表示
             gFrmプリント範囲.CntFP.mcntFPintPbar(1) = 4
@@ -328,12 +328,12 @@ Partial Public Class mFrmSK5020
                     gintE_Date = gobj日付管理.mintEnd年日付
                 Case 6      ' 期間
                     '期間指定の前期間取得
-                    intTmp1 = DateDiff(DateInterval.Day, dtmS_Date, dtmE_Date)
+                    int日数 = DateDiff(DateInterval.Day, dtmS_Date, dtmE_Date)
                     gintE_Date = Format(dtmS_Date.AddDays(-1), "yyyyMMdd")
                     ' The yyyyMMdd number is reformatted as yyyy/MM/dd text and converted back to
                     ' a Date.
                     dtmS_Date = Format(gintE_Date, "0000/00/00")
-                    gintS_Date = Format(dtmS_Date.AddDays(intTmp1 * -1), "yyyyMMdd")
+                    gintS_Date = Format(dtmS_Date.AddDays(int日数 * -1), "yyyyMMdd")
             End Select
             '■05 2015/10/21 Ver4.0ＳＫ標準対応 START
             With gFrm集計明細
@@ -382,13 +382,13 @@ Partial Public Class mFrmSK5020
             Else
                 gobjCommDB.psbログ出力(gstrPGMID & ",売上取得処理　中止されました。")
                 MsgBox("途中中止されました。")
-                blnStutas = True
+                blnStatus = True
                 Fncデータ取得実行 = False
             End If
         End If
 
         '在庫
-        If blnStutas = False Then
+        If blnStatus = False Then
 
             '進捗表示
             gFrmプリント範囲.CntFP.mcntFPintPbar(1) = 6
@@ -457,11 +457,11 @@ Partial Public Class mFrmSK5020
             Else
                 gobjCommDB.psbログ出力(gstrPGMID & ",在庫取得処理　中止されました。")
                 MsgBox("途中中止されました。")
-                blnStutas = True
+                blnStatus = True
             End If
         End If
 
-        If blnStutas = False Then
+        If blnStatus = False Then
             '進捗表示
             gFrmプリント範囲.CntFP.mcntFPintPbar(1) = 8
             gFrmプリント範囲.CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_PBAR)

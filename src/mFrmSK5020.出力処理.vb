@@ -18,7 +18,7 @@ Partial Public Class mFrmSK5020
         Dim フォーム As New mFrmRptPrint
         'Add Start 2014/09/29
         Dim intpdfRtn As Integer
-        Dim frmSK5020 As FrmSK5020_設定
+        Dim frm設定 As FrmSK5020_設定
         'Add End 2014/09/29
 
         With gFrmプリント範囲
@@ -32,10 +32,10 @@ Partial Public Class mFrmSK5020
             ' check the input, fetch data and produce output. Any other code does nothing.
             Select Case e  'Mod 2014/09/29
                 Case 17
-                    frmSK5020 = New FrmSK5020_設定
-                    Call frmSK5020.ShowDialog()
-                    Call frmSK5020.Dispose()
-                    frmSK5020 = Nothing
+                    frm設定 = New FrmSK5020_設定
+                    Call frm設定.ShowDialog()
+                    Call frm設定.Dispose()
+                    frm設定 = Nothing
                     Call .CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_FKEY)
 
                 Case 1
@@ -135,9 +135,9 @@ Partial Public Class mFrmSK5020
                                 gFrmプリント範囲.CntFP.cntsubFP_Disp(enumFPMsg_Type.ZZ_STRINFO)
 
                                 'PDFファイル出力関数の呼び出し
-                                intpdfRtn = subPDFFile_Out()
+                                intpdfRtn = fncPDFFile_Out()
 
-                                ' The report form opens only when subPDFFile_Out returns 0. Any
+                                ' The report form opens only when fncPDFFile_Out returns 0. Any
                                 ' other return leaves it unshown.
                                 If intpdfRtn = 0 Then
                                     gintPrintType = 3

@@ -62,23 +62,23 @@ Partial Public Class mFrmSK5020
             Select Case intI
                 Case 0
                     With gudtCommandData(1)
-                        .mstrConnand = strData(0)
+                        .mstrCommand = strData(0)
                     End With
                 Case 1
                     With gudtCommandData(2)
-                        .mstrConnand = strData(1)
+                        .mstrCommand = strData(1)
                     End With
                 Case 2
                     With gudtCommandData(3)
-                        .mstrConnand = strData(2)
+                        .mstrCommand = strData(2)
                     End With
                 Case 3
                     With gudtCommandData(4)
-                        .mstrConnand = strData(3)
+                        .mstrCommand = strData(3)
                     End With
                 Case 4
                     With gudtCommandData(5)
-                        .mstrConnand = strData(4)
+                        .mstrCommand = strData(4)
                     End With
             End Select
         Next

@@ -33,7 +33,7 @@ Namespace common
 
     'コマンドパラメータ
     Public Structure udtCommandData
-        Dim mstrConnand As String
+        Dim mstrCommand As String
     End Structure
 
     'チェックボックス・ラジオボタン定義（１グループ分）
